@@ -8,7 +8,7 @@ dotnet build src/App.vbproj
 dotnet build stubs/Stubs.vbproj
 (cd src && npm ci --no-audit --no-fund)
 run=$(mktemp -d)
-trap 'kill $(jobs -p) 2>/dev/null; rm -rf "$run"' EXIT
+trap 'kill $(jobs -p) 2>/dev/null; rm -rf "$run"' EXIT INT TERM
 cat > "$run/nginx.conf" <<CONF
 daemon off;
 pid $run/nginx.pid;
@@ -30,6 +30,6 @@ http {
 CONF
 fastcgi-mono-server4 /applications=/:"$PWD/src" /socket=tcp:127.0.0.1:$((PORT + 1)) &
 nginx -c "$run/nginx.conf" &
-until curl -so /dev/null "http://127.0.0.1:$PORT/html/PageLoad.html"; do sleep 1; done
+curl -sfo /dev/null --retry 60 --retry-connrefused --retry-delay 1 "http://127.0.0.1:$PORT/html/PageLoad.html"
 echo "Serving http://127.0.0.1:$PORT/Login.aspx"
 if [ "${1:-}" = test ]; then dotnet test tests; else wait; fi
