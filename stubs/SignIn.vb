@@ -28,8 +28,8 @@ Namespace Stubs
         End Sub
     End Module
 
-    ''' <summary>Login.aspx: checks the user name and password, fills the session and goes to the App Selector.</summary>
-    Public Class SignIn
+    ''' <summary>What the stand-in's pages share: a reusable handler that reads and writes the session.</summary>
+    Public MustInherit Class StandInPage
         Implements IHttpHandler, IRequiresSessionState
 
         Public ReadOnly Property IsReusable As Boolean Implements IHttpHandler.IsReusable
@@ -38,7 +38,14 @@ Namespace Stubs
             End Get
         End Property
 
-        Public Sub ProcessRequest(context As HttpContext) Implements IHttpHandler.ProcessRequest
+        Public MustOverride Sub ProcessRequest(context As HttpContext) Implements IHttpHandler.ProcessRequest
+    End Class
+
+    ''' <summary>Login.aspx: checks the user name and password, fills the session and goes to the App Selector.</summary>
+    Public Class SignIn
+        Inherits StandInPage
+
+        Public Overrides Sub ProcessRequest(context As HttpContext)
             Dim message As String = ""
             If context.Request.HttpMethod = "POST" Then
                 Dim user As String() = UsersFile.Find(context.Request.Form("UserName"), context.Request.Form("Password"))
@@ -58,15 +65,9 @@ Namespace Stubs
 
     ''' <summary>SignOut.aspx: abandons the session and goes back to the sign-in page.</summary>
     Public Class SignOut
-        Implements IHttpHandler, IRequiresSessionState
+        Inherits StandInPage
 
-        Public ReadOnly Property IsReusable As Boolean Implements IHttpHandler.IsReusable
-            Get
-                Return True
-            End Get
-        End Property
-
-        Public Sub ProcessRequest(context As HttpContext) Implements IHttpHandler.ProcessRequest
+        Public Overrides Sub ProcessRequest(context As HttpContext)
             context.Session.Abandon()
             context.Response.Redirect("Login.aspx", False)
         End Sub
@@ -74,15 +75,9 @@ Namespace Stubs
 
     ''' <summary>Common/ChangePassword.aspx: changes the signed-in user's password in the users file.</summary>
     Public Class ChangePassword
-        Implements IHttpHandler, IRequiresSessionState
+        Inherits StandInPage
 
-        Public ReadOnly Property IsReusable As Boolean Implements IHttpHandler.IsReusable
-            Get
-                Return True
-            End Get
-        End Property
-
-        Public Sub ProcessRequest(context As HttpContext) Implements IHttpHandler.ProcessRequest
+        Public Overrides Sub ProcessRequest(context As HttpContext)
             Dim message As String = ""
             Dim form As System.Collections.Specialized.NameValueCollection = context.Request.Form
             If context.Request.HttpMethod = "POST" Then
