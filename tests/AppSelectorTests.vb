@@ -61,6 +61,12 @@ Public Class AppSelectorTests
         page = GetPage(SignIn("guest"))
         Assert.Contains("<option selected=""selected"" value=""3"">", page)
         Assert.Contains(">Hillcrest Clinic</h1>", page)
+        ' A save that fails shows its message instead: here the data file has lost its UserDefaults.
+        Dim dataFile As String = Path.Combine(AppData, "AppData.xml")
+        File.WriteAllText(dataFile, Regex.Replace(File.ReadAllText(dataFile), "<UserDefaults( />|>.*?</UserDefaults>)", "", RegexOptions.Singleline))
+        page = PostBack(client, GetPage(client), "btnSaveHospital", "cmbDefaultHospital", "2")
+        Assert.Matches("\$\('#divErrorMessage'\)\.text\('.+'\)\.show\(\);", page)
+        Assert.DoesNotContain("$('#divSaveMessage').show();", page)
     End Sub
 
     <Fact>
