@@ -3,7 +3,7 @@
 # fastcgi-mono-server4 behind nginx, until Ctrl+C. "bash run.sh test" runs the tests against it instead.
 set -eu
 cd "$(dirname "$0")"
-export PORT=${PORT:-8080} MONO_IOMAP=all
+export PORT=${PORT:-8080}
 dotnet build src/App.vbproj
 dotnet build stubs/Stubs.vbproj
 (cd src && npm ci --no-audit --no-fund)
