@@ -22,6 +22,7 @@ Public Class AppSelector
     End Property
 
     Private Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Dim modules As List(Of AppModule) = DataStore.GetModules()
         If Not IsPostBack Then
             ' Binding fills the Module value in the close-button script; the lists are filled after it.
             DataBind()
@@ -29,11 +30,11 @@ Public Class AppSelector
             For Each hospital As Hospital In DataStore.GetHospitals()
                 cmbDefaultHospital.Items.Add(New ListItem(hospital.Name, hospital.Id) With {.Selected = hospital.Id = defaults.HospitalId})
             Next
-            For Each appModule As AppModule In DataStore.GetModules()
+            For Each appModule As AppModule In modules
                 cmbModules.Items.Add(New ListItem(appModule.Name, appModule.Code) With {.Selected = appModule.Code = defaults.ModuleCode})
             Next
         End If
-        For Each appModule As AppModule In DataStore.GetModules()
+        For Each appModule As AppModule In modules
             divMenu.Controls.Add(New HtmlAnchor With {.HRef = appModule.Link, .InnerText = appModule.Name})
         Next
     End Sub
