@@ -130,7 +130,7 @@ Public Class appselector_aspx
             "            });" & vbCrLf &
             vbCrLf &
             "            //Hide SignOut Menu" & vbCrLf &
-            "            $('body').on('blur', '#DivSignOut,DivSearchFilter', '', function () {" & vbCrLf &
+            "            $('body').on('blur', '#DivSignOut,#DivSearchFilter', '', function () {" & vbCrLf &
             "                $('#DivSignOut').hide('slow', function () {" & vbCrLf &
             "                    $('#DivSignOut').removeAttr(""tabindex"", ""1"");" & vbCrLf &
             "                });" & vbCrLf &
