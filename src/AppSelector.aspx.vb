@@ -218,7 +218,6 @@ Public Class appselector_aspx
 
     Public Sub __DataBind__control2(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim target As System.Web.UI.DataBoundLiteralControl = CType(sender, System.Web.UI.DataBoundLiteralControl)
-        Dim container As System.Web.UI.Page = CType(target.BindingContainer, System.Web.UI.Page)
         ' The encoded value lands inside a single-quoted JavaScript literal, between static string
         ' 0 (ending in "if ('") and static string 1 (starting with "' == 'WP'").
         ' JavaScriptStringEncode escapes quotes and backslashes so the value cannot end that
