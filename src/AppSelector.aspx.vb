@@ -257,12 +257,9 @@ Public Class appselector_aspx
         CType(ctrl, System.Web.UI.IAttributeAccessor).SetAttribute("class", "TopHeader")
         ' The hospital label is added before the address label, which fixes their indices at 0 and
         ' 1 for __RenderDivTopHeader.
-        Dim hospitalLabel As System.Web.UI.HtmlControls.HtmlGenericControl = Me.__BuildControllblHospital()
-        Dim addressLabel As System.Web.UI.HtmlControls.HtmlGenericControl
         Dim parser As System.Web.UI.IParserAccessor = CType(ctrl, System.Web.UI.IParserAccessor)
-        parser.AddParsedSubObject(hospitalLabel)
-        addressLabel = Me.__BuildControllblHospitalAddress()
-        parser.AddParsedSubObject(addressLabel)
+        parser.AddParsedSubObject(Me.__BuildControllblHospital())
+        parser.AddParsedSubObject(Me.__BuildControllblHospitalAddress())
         ' With a render delegate, the div writes only what __RenderDivTopHeader writes. The two
         ' child labels appear only because that method renders them by index.
         ctrl.SetRenderMethodDelegate(New System.Web.UI.RenderMethod(AddressOf Me.__RenderDivTopHeader))
@@ -322,15 +319,12 @@ Public Class appselector_aspx
         divAppSelector = ctrl
         ctrl.ID = "divAppSelector"
         CType(ctrl, System.Web.UI.IAttributeAccessor).SetAttribute("style", "background-color: #E7E6E6;")
-        Dim licenseInfoLabel, licenseCompanyLabel As System.Web.UI.HtmlControls.HtmlGenericControl
         Dim parser As System.Web.UI.IParserAccessor = CType(ctrl, System.Web.UI.IParserAccessor)
         ' This slice (551, length 11737) ends at 12288, where the form's own slice begins.
         parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(551, 11737, True))
-        licenseInfoLabel = Me.__BuildControllblLicenseInfo()
-        parser.AddParsedSubObject(licenseInfoLabel)
+        parser.AddParsedSubObject(Me.__BuildControllblLicenseInfo())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "    "))
-        licenseCompanyLabel = Me.__BuildControllblLicenseCompany()
-        parser.AddParsedSubObject(licenseCompanyLabel)
+        parser.AddParsedSubObject(Me.__BuildControllblLicenseCompany())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl("    " & vbCrLf & "</div>" & vbCrLf))
         Return ctrl
     End Function
@@ -442,41 +436,26 @@ Public Class appselector_aspx
         Dim ctrl As New System.Web.UI.HtmlControls.HtmlForm()
         form1 = ctrl
         ctrl.ID = "form1"
-        Dim topHeader, serialPopupLabel As System.Web.UI.HtmlControls.HtmlGenericControl
-        Dim refreshLicenseButton As System.Web.UI.HtmlControls.HtmlInputButton
-        Dim appSelectorDiv, menuDiv As System.Web.UI.HtmlControls.HtmlGenericControl
-        Dim defaultHospitalList As System.Web.UI.WebControls.DropDownList
-        Dim saveHospitalButton As System.Web.UI.HtmlControls.HtmlInputButton
-        Dim modulesList As System.Web.UI.WebControls.DropDownList
-        Dim saveButton As System.Web.UI.HtmlControls.HtmlInputButton
-        Dim infoPopupLabel, companyPopupLabel As System.Web.UI.HtmlControls.HtmlGenericControl
         Dim parser As System.Web.UI.IParserAccessor = CType(ctrl, System.Web.UI.IParserAccessor)
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf))
-        topHeader = Me.__BuildControlDivTopHeader()
-        parser.AddParsedSubObject(topHeader)
+        parser.AddParsedSubObject(Me.__BuildControlDivTopHeader())
         ' Both message divs are static and share the page with the script, which can address them
         ' by these IDs.
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf &
             "<div id=""divSaveMessage"" style=""width:300px;"">Saved.</div>" & vbCrLf &
             "<div id=""divErrorMessage"" style=""""></div>" & vbCrLf))
-        appSelectorDiv = Me.__BuildControldivAppSelector()
-        parser.AddParsedSubObject(appSelectorDiv)
+        parser.AddParsedSubObject(Me.__BuildControldivAppSelector())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "<div id=""divMenuContainer"">" & vbCrLf & "    "))
-        menuDiv = Me.__BuildControldivMenu()
-        parser.AddParsedSubObject(menuDiv)
+        parser.AddParsedSubObject(Me.__BuildControldivMenu())
         ' This slice (12288, length 277) sits between the menu div and the default hospital list.
         parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(12288, 277, True))
-        defaultHospitalList = Me.__BuildControlcmbDefaultHospital()
-        parser.AddParsedSubObject(defaultHospitalList)
+        parser.AddParsedSubObject(Me.__BuildControlcmbDefaultHospital())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "    "))
-        saveHospitalButton = Me.__BuildControlbtnSaveHospital()
-        parser.AddParsedSubObject(saveHospitalButton)
+        parser.AddParsedSubObject(Me.__BuildControlbtnSaveHospital())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "        "))
-        modulesList = Me.__BuildControlcmbModules()
-        parser.AddParsedSubObject(modulesList)
+        parser.AddParsedSubObject(Me.__BuildControlcmbModules())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "         "))
-        saveButton = Me.__BuildControlbtnSave()
-        parser.AddParsedSubObject(saveButton)
+        parser.AddParsedSubObject(Me.__BuildControlbtnSave())
         ' divLicenseInfo starts hidden. The #btnLicenseInfo click handler opens it as a 400 by 100
         ' modal dialog.
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf &
@@ -484,19 +463,15 @@ Public Class appselector_aspx
             "    <div id=""divLicenseInfo"" style=""display:none;padding:10px; box-sizing: border-box;background-color: white;font-size: 13px;"">" & vbCrLf &
             "       <div style=""padding:10px; box-sizing: border-box;"">" & vbCrLf &
             "         "))
-        infoPopupLabel = Me.__BuildControllblLicenseInfoPopup()
-        parser.AddParsedSubObject(infoPopupLabel)
+        parser.AddParsedSubObject(Me.__BuildControllblLicenseInfoPopup())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "         "))
-        companyPopupLabel = Me.__BuildControllblLicenseCompanyPopup()
-        parser.AddParsedSubObject(companyPopupLabel)
+        parser.AddParsedSubObject(Me.__BuildControllblLicenseCompanyPopup())
         ' The serial label follows the fixed text "Serial Number", so moving it moves its caption
         ' as well.
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl("<p/>" & vbCrLf & "         Serial Number  "))
-        serialPopupLabel = Me.__BuildControllblLicenseSerialPopup()
-        parser.AddParsedSubObject(serialPopupLabel)
+        parser.AddParsedSubObject(Me.__BuildControllblLicenseSerialPopup())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl("<p/>" & vbCrLf & "         "))
-        refreshLicenseButton = Me.__BuildControlbtnRefreshLicense()
-        parser.AddParsedSubObject(refreshLicenseButton)
+        parser.AddParsedSubObject(Me.__BuildControlbtnRefreshLicense())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "         </div>" & vbCrLf & "    </div>" & vbCrLf & "    "))
         Return ctrl
     End Function
@@ -506,14 +481,11 @@ Public Class appselector_aspx
         ' Culture is set before any control is built. The Convert.ToString in __DataBind__control2
         ' uses CurrentCulture.
         Me.InitializeCulture()
-        Dim scriptLiteral As System.Web.UI.DataBoundLiteralControl = Me.__BuildControl__control2()
-        Dim form As System.Web.UI.HtmlControls.HtmlForm
         Dim parser As System.Web.UI.IParserAccessor = CType(__ctrl, System.Web.UI.IParserAccessor)
         ' Adding the script before the form fixes their Controls indices (0 and 1), which
         ' __Render__control1 relies on.
-        parser.AddParsedSubObject(scriptLiteral)
-        form = Me.__BuildControlform1()
-        parser.AddParsedSubObject(form)
+        parser.AddParsedSubObject(Me.__BuildControl__control2())
+        parser.AddParsedSubObject(Me.__BuildControlform1())
         ' From here on the page renders only through __Render__control1, which writes its own head
         ' markup and then the two children.
         __ctrl.SetRenderMethodDelegate(New System.Web.UI.RenderMethod(AddressOf Me.__Render__control1))
